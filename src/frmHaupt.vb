@@ -56,8 +56,8 @@ Public Class frmHaupt
                     .InstallationFolder.Supervisor = GetSetting("Supervisor DE", "Startup", "Path", "Path")
                     .InstallationFolder.InspectionPlaner = GetSetting("PCDMIS_Preset & Measure Inspection Planer", "Startup", "Path", "")
                     .PCDMIS_Preset_Measure_Files = "C:\PCDMIS_Preset_Measure_Files"
-                    .JSONAppDataFolder = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData).ToString & "\Hexagon\PC-DMIS\" & PCDMISLastUsedVersionString
-                    .JSONProgramDataFolder = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString & "\Hexagon\PC-DMIS\" & PCDMISLastUsedVersionString
+                    .JSONAppDataFolder = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Hexagon", "PC-DMIS", PCDMISLastUsedVersionString)
+                    .JSONProgramDataFolder = IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Hexagon", "PC-DMIS", PCDMISLastUsedVersionString)
 
 
                     Dim StrVersion As String

@@ -161,9 +161,9 @@ Module mdlVariablenFunktionen
     Public Function SetBackSlashOnEndOfPath(ByVal PathName As String)
         Try
             ' An empty string or Nothing is returned unchanged instead of becoming a lone
-            ' backslash.
+            ' separator.
             If PathName <> String.Empty Then
-                If Right(PathName, 1) <> "\" Then PathName = PathName & "\"
+                If Right(PathName, 1) <> IO.Path.DirectorySeparatorChar Then PathName = PathName & IO.Path.DirectorySeparatorChar
                 Return PathName
             End If
         Catch ex As Exception
