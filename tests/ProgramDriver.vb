@@ -29,12 +29,12 @@ Public Module ProgramDriver
         Return Form
     End Function
 
-    ''' <summary>Answers the next folder dialog of this process, once it is open, with Answer.</summary>
+    ''' <summary>Answers the next folder dialog of this process with Answer, once it is shown.</summary>
     Public Sub AnswerFolderDialog(ByVal Answer As Action(Of Form))
         Dim Timer As New Timer With {.Interval = 200}
         AddHandler Timer.Tick, Sub()
                                    For Each Dialog As Form In Application.OpenForms
-                                       If Dialog.Text = "Browse For Folder" Then
+                                       If Dialog.Text = "Browse For Folder" AndAlso Dialog.Visible Then
                                            Timer.Dispose()
                                            Answer(Dialog)
                                            Return
