@@ -12,6 +12,8 @@ Public Class AdditionalFoldersTests
 
     Private Sub ChooseInDialog(ByVal Form As frmHaupt, ByVal Caption As String, ByVal Answer As Action(Of Form))
         AnswerFolderDialog(Answer)
+        ' A click on an item closes the menu, then runs the item.
+        Form.taskmenu.Close()
         Form.taskmenu.Items.Cast(Of ToolStripItem).Single(Function(Item) Item.Text = Caption).PerformClick()
     End Sub
 

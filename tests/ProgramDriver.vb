@@ -54,16 +54,19 @@ Public Module ProgramDriver
     End Function
 
     Public Function StartProgram() As Process
+        ' Sends the X server what this process still holds back, such as the closing of the
+        ' windows of its own forms, which have the same names.
+        Application.DoEvents()
         Dim Info As New ProcessStartInfo("mono", Chr(34) & Path.Combine(ProgramFolder, "PCDPAMSuiteErrorReportingTool.exe") & Chr(34)) With {.UseShellExecute = False, .WorkingDirectory = ProgramFolder}
         Return Process.Start(Info)
     End Function
 
-    ''' <summary>The first X window whose name fits Pattern, waiting up to 60 seconds for it.</summary>
+    ''' <summary>The first X window whose name fits Pattern, once it is shown, waiting up to 60 seconds for it.</summary>
     Public Function WaitForWindow(ByVal Pattern As String) As String
-        For Attempt As Integer = 1 To 120
+        For Attempt As Integer = 1 To 60
             Dim Found As String = Run("xdotool", "search --onlyvisible --name '" & Pattern & "'").Trim()
+            Threading.Thread.Sleep(1000)
             If Found <> "" Then Return Found.Split(ControlChars.Lf)(0)
-            Threading.Thread.Sleep(500)
         Next
         Throw New TimeoutException("No window " & Pattern)
     End Function
