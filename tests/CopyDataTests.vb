@@ -1,4 +1,3 @@
-Imports System.Text.RegularExpressions
 Imports System.Xml
 Imports Microsoft.Win32
 
@@ -77,7 +76,7 @@ Public Class CopyDataTests
         Assert.That(Directory.GetDirectories(Output, "Archiv_*"), [Is].Empty)
         Dim Log As String = File.ReadAllText(Path.Combine(Output, "PCDPAMSuiteErrorReportingTool.log"))
         Assert.That(Log, Does.Match("^\d\d\.\d\d\.\d{4} {10}\d\d:\d\d:\d\d {10}PCDPAMSuiteErrorReportingTool {10}Version 1\.0\.0\.0"))
-        Assert.That(Log, Does.Contain("butCopyAllSelectedData_Click"))
+        Assert.That(Log, Does.Contain("Process.Start").And.Contains("butCopyAllSelectedData_Click"))
     End Sub
 
     <Test>

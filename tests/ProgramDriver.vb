@@ -1,5 +1,4 @@
 Imports System.Reflection
-Imports System.Runtime.InteropServices
 
 ''' <summary>
 ''' Runs the program for the tests: in this process through its own start (MyApplication), or as
