@@ -477,9 +477,9 @@ Public Class frmHaupt
                         ' the Archiv_<Sync> staging folder.
                         Dim BoolSaved As Boolean = Create7zDataFile(SetBackSlashOnEndOfPath(My.Application.Info.DirectoryPath) & "7za.exe", SetBackSlashOnEndOfPath(NewFolder), SetBackSlashOnEndOfPath(My.Settings.LastSelectedFolder) & My.Application.Info.ProductName & "_Data_" & Sync & ".7z")
 
-                        ' The staging folder is removed only when the delete right check passes;
-                        ' otherwise it stays next to the archive.
-                        If IO.Directory.Exists(SetBackSlashOnEndOfPath(NewFolder)) Then
+                        ' The staging folder is removed only when the archive was made and the
+                        ' delete right check passes; otherwise it stays in the chosen folder.
+                        If BoolSaved = True And IO.Directory.Exists(SetBackSlashOnEndOfPath(NewFolder)) Then
                             If dtaPaths.DirectoryPermissionsExist(NewFolder, SetBackSlashOnEndOfPath(NewFolder), "FolderDelete") = True Then
                                 IO.Directory.Delete(SetBackSlashOnEndOfPath(NewFolder), True)
                             End If

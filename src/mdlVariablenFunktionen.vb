@@ -69,9 +69,11 @@ Module mdlVariablenFunktionen
                                 Case False
                                     Dim NeuerName As String
                                     NeuerName = IO.Path.GetFileName(strDateiname)
-                                    ' Unlike the other branches, this one drops only names with
-                                    ' "^" or "~" and keeps every extension on the exclusion list.
-                                    If Split(NeuerName, "^").Length <= 1 And Split(NeuerName, "~").Length <= 1 Then
+                                    If NeuerName.ToLower.Contains("^") = False And NeuerName.ToLower.Contains("~") = False _
+                                    And NeuerName.ToLower.Contains(".rul") = False And NeuerName.ToLower.Contains(".clr") = False And NeuerName.ToLower.Contains(".pdf") = False _
+                                    And NeuerName.ToLower.Contains(".jpg") = False And NeuerName.ToLower.Contains(".bmp") = False And NeuerName.ToLower.Contains(".cad") = False _
+                                    And NeuerName.ToLower.Contains(".igs") = False And NeuerName.ToLower.Contains(".iges") = False And NeuerName.ToLower.Contains(".dxf") = False _
+                                    And NeuerName.ToLower.Contains(".catpart") = False And NeuerName.ToLower.Contains(".rtp") = False And NeuerName.ToLower.Contains(".lbl") = False And NeuerName.ToLower.Contains(".png") = False Then
                                         Select Case WithExtension
                                             Case False
                                                 NeuerName = IO.Path.GetFileNameWithoutExtension(NeuerName)
@@ -185,10 +187,10 @@ Module mdlVariablenFunktionen
                 End If
             End If
             commandLine = commandLine.Replace("\\", "\")
-            ' Waits for 7z to exit. True means only that the process ran to its end, and the
-            ' archive content is not checked.
+            ' Waits for 7z to exit. True means that the archive file exists then; its content is
+            ' not checked.
             Dim uk As Integer = Shell(commandLine, AppWinStyle.NormalFocus, True)
-            Return True
+            Return IO.File.Exists(FullPathDestinstionFile)
         Catch ex As Exception
             DebugdateiSchreibenUndSchliessen(ex.StackTrace)
         End Try

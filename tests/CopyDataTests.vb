@@ -80,6 +80,21 @@ Public Class CopyDataTests
     End Sub
 
     <Test>
+    Public Sub CopyDataKeepsTheCollectedDataWhenNoArchiveIsMade()
+        Dim Output As String = NewFolder()
+        SeedDialogFolders(Output, Output)
+        ' No 7-Zip on the search path, so the 7za.exe beside the program makes no archive.
+        Program = StartProgram(NewFolder())
+        Click(WaitForWindow("^Copy data$"))
+        Click(WaitForWindow("^OK$"))
+        WaitForWindow("^Error !")
+        Click(WaitForWindow("^OK$"))
+        Assert.That(Program.WaitForExit(60000))
+        Assert.That(Directory.GetFiles(Output, "*.7z"), [Is].Empty)
+        Assert.That(File.Exists(Path.Combine(Directory.GetDirectories(Output, "Archiv_*").Single(), "Permissions.dat")))
+    End Sub
+
+    <Test>
     Public Sub CancelInTheFolderDialogMakesNoArchive()
         Dim Output As String = NewFolder()
         SeedDialogFolders(Output, Output)

@@ -52,11 +52,12 @@ Public Module ProgramDriver
         End Using
     End Function
 
-    Public Function StartProgram() As Process
+    Public Function StartProgram(Optional ByVal SearchPath As String = Nothing) As Process
         ' Sends the X server what this process still holds back, such as the closing of the
         ' windows of its own forms, which have the same names.
         Application.DoEvents()
         Dim Info As New ProcessStartInfo("mono", Chr(34) & Path.Combine(ProgramFolder, "PCDPAMSuiteErrorReportingTool.exe") & Chr(34)) With {.UseShellExecute = False, .WorkingDirectory = ProgramFolder}
+        If SearchPath IsNot Nothing Then Info.EnvironmentVariables("PATH") = SearchPath
         Return Process.Start(Info)
     End Function
 

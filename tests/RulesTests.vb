@@ -10,8 +10,7 @@ Public Class RulesTests
         Assert.That(Names(True, True, True), [Is].EqualTo({Path.Combine(Folder, "a.txt")}))
         Assert.That(Names(True, True, False), [Is].EqualTo({Path.Combine(Folder, "a.txt"), Path.Combine(Folder, "sub", "e.txt")}))
         Assert.That(Names(False, False, False), [Is].EqualTo({"a", "e"}))
-        ' Bare names at the top level drop only the marked names.
-        Assert.That(Names(False, True, True), [Is].EqualTo({"a.txt", "d.pdf"}))
+        Assert.That(Names(False, True, True), [Is].EqualTo({"a.txt"}))
         Assert.That(mdlVariablenFunktionen.DirDurchsuchen("", "*.*", Path.Combine(Folder, "missing")), [Is].Empty)
     End Sub
 
