@@ -41,6 +41,15 @@ Public Class CopyDataTests
         Xml.Save(Settings)
     End Sub
 
+    ''' <summary>Copy data into the folder the dialog opens at, then OK on the error that ends the program.</summary>
+    Private Sub CopyDataUntilTheFinalError()
+        Click(WaitForWindow("^Copy data$"))
+        Click(WaitForWindow("^OK$"))
+        WaitForWindow("^Error !")
+        Click(WaitForWindow("^OK$"))
+        Assert.That(Program.WaitForExit(60000))
+    End Sub
+
     <Test>
     Public Sub CopyDataPacksTheDataIntoAnArchiveAndLogsTheFinalError()
         Dim VersionFolder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), "Hexagon", "PC-DMIS", "2030 R1")
@@ -57,11 +66,7 @@ Public Class CopyDataTests
         Click(Main, 100, 175, 3)
         Click(Main, 130, 188)
         Click(WaitForWindow("^OK$"))
-        Click(WaitForWindow("^Copy data$"))
-        Click(WaitForWindow("^OK$"))
-        WaitForWindow("^Error !")
-        Click(WaitForWindow("^OK$"))
-        Assert.That(Program.WaitForExit(60000))
+        CopyDataUntilTheFinalError()
 
         Dim Archive As String = Directory.GetFiles(Output, "*.7z").Single()
         Assert.That(Path.GetFileName(Archive), Does.Match("^PCDPAMSuiteErrorReportingTool_Data_\d{8}_\d{6}\.7z$"))
@@ -85,11 +90,7 @@ Public Class CopyDataTests
         SeedDialogFolders(Output, Output)
         ' No 7-Zip on the search path, so the 7za.exe beside the program makes no archive.
         Program = StartProgram(NewFolder())
-        Click(WaitForWindow("^Copy data$"))
-        Click(WaitForWindow("^OK$"))
-        WaitForWindow("^Error !")
-        Click(WaitForWindow("^OK$"))
-        Assert.That(Program.WaitForExit(60000))
+        CopyDataUntilTheFinalError()
         Assert.That(Directory.GetFiles(Output, "*.7z"), [Is].Empty)
         Assert.That(File.Exists(Path.Combine(Directory.GetDirectories(Output, "Archiv_*").Single(), "Permissions.dat")))
     End Sub
