@@ -162,7 +162,7 @@ Public Class frmHaupt
         Dim BoolExpected As Boolean = True
 
         Try
-            Dim listDirektory As List(Of String) = New List(Of String)
+            Dim listDirektory As List(Of String)
             ' The list of folders for the archive is started empty on every click.
             FoldersWithDataForZIPFile = New List(Of String)
 
@@ -171,9 +171,7 @@ Public Class frmHaupt
             Dim BoolRet As Boolean = False
             Dim CanCopy As Boolean = False
             Dim BoolSucces As Boolean = False
-            Dim StrFolder As String = String.Empty
-            Dim FoldersWithData As List(Of String) = New List(Of String)
-            Dim DR As DialogResult = New DialogResult
+            Dim DR As DialogResult
 
             Dim openFolderDialog As New OpenFolderDialog()
             With openFolderDialog
@@ -316,7 +314,6 @@ Public Class frmHaupt
 
                         FileForPostprocessindData.WriteLine("Setting" & "   " & vbTab & "PCDMIS key SearchOrder" & vbTab & " = " & APPSettings.SearchOrder.ToString)
 
-                        listDirektory = New List(Of String)
                         ' The list of JSON paths is built before the existence check. Its entries
                         ' are logged one by one with their read right, and then only *.json files
                         ' are copied.
@@ -335,7 +332,6 @@ Public Class frmHaupt
                             BoolSucces = CopyDataFromFolder(APPSettings.JSONAppDataFolder, String.Empty, NewFolder, "*.json")
                         End If
 
-                        listDirektory = New List(Of String)
                         listDirektory = DirDurchsuchen("c:\windows\", "*.json", SetBackSlashOnEndOfPath(APPSettings.JSONProgramDataFolder), True, True, True)
 
                         If IO.Directory.Exists(SetBackSlashOnEndOfPath(APPSettings.JSONProgramDataFolder)) = True Then
@@ -514,7 +510,7 @@ Public Class frmHaupt
     ''' </summary>
     Private Sub dgvAdditionalFolders_MouseDown(sender As Object, e As MouseEventArgs) Handles dgvAdditionalFolders.MouseDown
         Try
-            Dim theHitTestInfo As DataGridView.HitTestInfo = Nothing, theCell As DataGridViewCell = Nothing
+            Dim theHitTestInfo As DataGridView.HitTestInfo = Nothing
             Dim Item As ToolStripMenuItem = Nothing
 
             taskmenu.Items.Clear()
@@ -566,7 +562,7 @@ Public Class frmHaupt
     ''' </summary>
     Private Sub ContextMenuItems_Click(sender As Object, e As EventArgs)
         Try
-            Dim DR As DialogResult = New DialogResult
+            Dim DR As DialogResult
             Dim openFolderDialog As New OpenFolderDialog()
 
             Select Case sender.ToString

@@ -189,7 +189,7 @@ Module mdlVariablenFunktionen
             commandLine = commandLine.Replace("\\", "\")
             ' Waits for 7z to exit. True means that the archive file exists then; its content is
             ' not checked.
-            Dim uk As Integer = Shell(commandLine, AppWinStyle.NormalFocus, True)
+            Shell(commandLine, AppWinStyle.NormalFocus, True)
             Return IO.File.Exists(FullPathDestinstionFile)
         Catch ex As Exception
             DebugdateiSchreibenUndSchliessen(ex.StackTrace)
@@ -234,7 +234,6 @@ Module mdlVariablenFunktionen
                                        Optional CopyOnlyWithExtention As String = "*.*") As Boolean
         Dim Data As New List(Of String), strFilenameWithOutPath As String = String.Empty, strFilename As String, strFilenameNew As String
         Try
-            Data = New List(Of String)
             Data = DirDurchsuchen("c:\windows\", CopyOnlyWithExtention, SetBackSlashOnEndOfPath(MainSearchFolder) & SubSearchFolder, True, True, False)
             If Data.Count > 0 Then
                 frmHaupt.ProgressBarStatus.Value = 0
@@ -257,7 +256,6 @@ Module mdlVariablenFunktionen
                             End Select
                     End Select
                     strFilenameWithOutPath = SetBackSlashOnEndOfPath(strFilenameWithOutPath)
-                    strFilename = SetBackSlashOnEndOfPath(MainSearchFolder)
                     strFilename = Data(i)
                     ' The destination is built by swapping the source root for the temp root. For
                     ' example, with root "C:\Data" and temp "D:\Tmp", "C:\Data\Sub\a.txt" becomes
@@ -307,7 +305,6 @@ Module mdlVariablenFunktionen
                 .RowHeadersBorderStyle = DataGridViewHeaderBorderStyle.None
                 .DefaultCellStyle.BackColor = Color.FromArgb(CInt(CByte(31)), CInt(CByte(56)), CInt(CByte(63)))
                 .BackgroundColor = BackgroundColor
-                .EnableHeadersVisualStyles = False
                 .ColumnHeadersDefaultCellStyle.BackColor = Color.FromArgb(CInt(CByte(63)), CInt(CByte(83)), CInt(CByte(90)))
                 .RowHeadersDefaultCellStyle.BackColor = Color.FromArgb(CInt(CByte(63)), CInt(CByte(83)), CInt(CByte(90)))
                 .RowsDefaultCellStyle.BackColor = Color.FromArgb(CInt(CByte(31)), CInt(CByte(56)), CInt(CByte(63)))
@@ -362,7 +359,7 @@ Module mdlVariablenFunktionen
     ''' </summary>
     Public Sub DebugdateiSchreibenUndSchliessen(ByVal Fehler As String)
         frmHaupt.Hide()
-        Dim RemoveReturnValue As Boolean = RemovePathFromString(Fehler)
+        RemovePathFromString(Fehler)
 
         Dim DateiNr As Integer
         DateiNr = FreeFile()
