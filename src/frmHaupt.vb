@@ -48,8 +48,8 @@ Public Class frmHaupt
                 ' including 0 for an unknown drive, ends the program.
                 If StRet = DRIVE_FIXED Then
 
-                    .OldFolderAlleUserEinstellungen = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString
-                    .DocumentsHexagonFolder = Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments).ToString & "\Hexagon"
+                    .OldFolderAlleUserEinstellungen = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData)
+                    .DocumentsHexagonFolder = Environment.GetFolderPath(Environment.SpecialFolder.CommonDocuments) & "\Hexagon"
                     ' GetSetting reads the Visual Basic per-user registry area. A missing key
                     ' returns the default given as the last argument.
                     .InstallationFolder.PresetAndMeasure = GetSetting("PCDMIS_Preset & Measure", "Startup", "Path", "")
@@ -216,7 +216,7 @@ Public Class frmHaupt
                         ' above.
                         FileForPostprocessindData = New StreamWriter(SetBackSlashOnEndOfPath(NewFolder) & "Permissions.dat", False, UTF8)
 
-                        FileForPostprocessindData.WriteLine("Created with" & vbTab & Application.ProductName & vbTab & "Version " & Application.ProductVersion.ToString)
+                        FileForPostprocessindData.WriteLine("Created with" & vbTab & Application.ProductName & vbTab & "Version " & Application.ProductVersion)
 
                         Dim ObjApp As Engine.Applications = New Applications
                         ' Report lines are tab-separated: a category word (Version, RegWrite,
@@ -238,22 +238,22 @@ Public Class frmHaupt
                         Dim BoolCanCopyTool As String = 0
 
                         BoolRet = MyPCDMIS.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointX", BoolCanCopyTool)
-                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointX Exists" & vbTab & "= " & BoolCanCopyTool.ToString.ToUpper)
+                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointX Exists" & vbTab & "= " & BoolCanCopyTool.ToUpper)
 
                         BoolCanCopyTool = "0"
 
                         BoolRet = MyPCDMIS.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointY", BoolCanCopyTool)
-                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointY Exists" & vbTab & "= " & BoolCanCopyTool.ToString.ToUpper)
+                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointY Exists" & vbTab & "= " & BoolCanCopyTool.ToUpper)
 
                         BoolCanCopyTool = "0"
 
                         BoolRet = MyPCDMIS.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointZ", BoolCanCopyTool)
-                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointZ Exists" & vbTab & "= " & BoolCanCopyTool.ToString.ToUpper)
+                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointZ Exists" & vbTab & "= " & BoolCanCopyTool.ToUpper)
 
                         BoolCanCopyTool = "0"
 
                         BoolRet = MyPCDMIS.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointMoveSequence", BoolCanCopyTool)
-                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointMoveSequence Exists" & vbTab & "= " & vbTab & BoolCanCopyTool.ToString.ToUpper)
+                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointMoveSequence Exists" & vbTab & "= " & vbTab & BoolCanCopyTool.ToUpper)
 
                         'Ordner mit den Ausrichtungsfiles laden
                         APPSettings.FolderWKSExternSetting = String.Empty

@@ -108,7 +108,7 @@ Module mdlVariablenFunktionen
     Private Function RemovePathFromString(ByVal MessageString As String) As Boolean
         Try
             Dim MessageList As New List(Of String)
-            Dim MessageArray, MessageArray2 As Array
+            Dim MessageArray, MessageArray2 As String()
             Dim NewMessageString As String
             MessageArray = Split(MessageString, vbCrLf)
             MessageArray2 = Nothing
@@ -116,16 +116,16 @@ Module mdlVariablenFunktionen
             For i = 0 To MessageArray.Length - 1
                 MessageArray2 = Split(MessageArray(i), "\")
                 If MessageArray2.Length > 1 Then
-                    Select Case Split(MessageArray2(0).ToString, ") ").Length > 1
+                    Select Case Split(MessageArray2(0), ") ").Length > 1
                         Case True
-                            MessageList.Add(Split(MessageArray2(0).ToString, ") ")(0) & ") in " & MessageArray2(MessageArray2.Length - 1).ToString)
+                            MessageList.Add(Split(MessageArray2(0), ") ")(0) & ") in " & MessageArray2(MessageArray2.Length - 1))
                         Case False
                             ' Without ") ", only the text after the last backslash is kept, so a
                             ' plain path shrinks to its file name.
-                            MessageList.Add(MessageArray2(MessageArray2.Length - 1).ToString)
+                            MessageList.Add(MessageArray2(MessageArray2.Length - 1))
                     End Select
                 Else
-                    MessageList.Add(MessageArray(i).ToString)
+                    MessageList.Add(MessageArray(i))
                 End If
             Next
             For i = 0 To MessageList.Count - 1
@@ -133,9 +133,9 @@ Module mdlVariablenFunktionen
                     Case True
                         ' NewMessageString starts as Nothing, so the first line gets no leading
                         ' line break and every later line gets one.
-                        NewMessageString += MessageList(i).ToString
+                        NewMessageString += MessageList(i)
                     Case False
-                        NewMessageString += vbCrLf & MessageList(i).ToString
+                        NewMessageString += vbCrLf & MessageList(i)
                 End Select
             Next
             MessageBox.Show(NewMessageString, "Error !                      Version: " & My.Application.Info.Version.ToString, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -277,7 +277,7 @@ Module mdlVariablenFunktionen
                         End Try
                     Else
                         FileForPostprocessindData.WriteLine("FileCopy" & vbTab & vbTab & "File couldn't be copy, file path to long" & vbCrLf & "Sourcen = " & vbTab &
-                                                  strFilename.ToString.ToUpper & vbCrLf & "Destination = " & vbTab & strFilenameNew.ToString.ToUpper)
+                                                  strFilename.ToUpper & vbCrLf & "Destination = " & vbTab & strFilenameNew.ToUpper)
                     End If
                     Try
                         ' Guarded because Value cannot go past Maximum.
@@ -303,11 +303,11 @@ Module mdlVariablenFunktionen
                 .BorderStyle = BorderStyle.None
                 .ColumnHeadersBorderStyle = DataGridViewHeaderBorderStyle.None
                 .RowHeadersBorderStyle = DataGridViewHeaderBorderStyle.None
-                .DefaultCellStyle.BackColor = Color.FromArgb(CInt(CByte(31)), CInt(CByte(56)), CInt(CByte(63)))
+                .DefaultCellStyle.BackColor = Color.FromArgb(31, 56, 63)
                 .BackgroundColor = BackgroundColor
-                .ColumnHeadersDefaultCellStyle.BackColor = Color.FromArgb(CInt(CByte(63)), CInt(CByte(83)), CInt(CByte(90)))
-                .RowHeadersDefaultCellStyle.BackColor = Color.FromArgb(CInt(CByte(63)), CInt(CByte(83)), CInt(CByte(90)))
-                .RowsDefaultCellStyle.BackColor = Color.FromArgb(CInt(CByte(31)), CInt(CByte(56)), CInt(CByte(63)))
+                .ColumnHeadersDefaultCellStyle.BackColor = Color.FromArgb(63, 83, 90)
+                .RowHeadersDefaultCellStyle.BackColor = Color.FromArgb(63, 83, 90)
+                .RowsDefaultCellStyle.BackColor = Color.FromArgb(31, 56, 63)
                 .DefaultCellStyle.ForeColor = ForeColor
                 .ColumnHeadersDefaultCellStyle.ForeColor = ForeColor
                 .RowHeadersDefaultCellStyle.ForeColor = ForeColor
@@ -323,7 +323,7 @@ Module mdlVariablenFunktionen
                 ' Without the flag, the grid's existing alternating-row style is left as it was.
                 If UseAlternativeRowDefaultCellStyle = True Then
                     .AlternatingRowsDefaultCellStyle.Font = New Font("Open Sans", 8.25F, FontStyle.Regular)
-                    .AlternatingRowsDefaultCellStyle.BackColor = Color.FromArgb(CInt(CByte(10)), CInt(CByte(50)), CInt(CByte(50)))
+                    .AlternatingRowsDefaultCellStyle.BackColor = Color.FromArgb(10, 50, 50)
                     .AlternatingRowsDefaultCellStyle.ForeColor = ForeColor
                 End If
             End With
@@ -368,8 +368,8 @@ Module mdlVariablenFunktionen
         ' one.
         FileOpen(DateiNr, SetBackSlashOnEndOfPath(My.Settings.LastSelectedFolder) & My.Application.Info.ProductName & ".log", OpenMode.Append)
         Dim Datum, Zeit, Produkt, Version As String
-        Datum = Format(Today, "dd.MM.yyyy").ToString
-        Zeit = Format(TimeOfDay, "HH:mm:ss").ToString
+        Datum = Format(Today, "dd.MM.yyyy")
+        Zeit = Format(TimeOfDay, "HH:mm:ss")
         Produkt = My.Application.Info.ProductName
         Version = My.Application.Info.Version.ToString
 
