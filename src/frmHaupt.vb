@@ -61,7 +61,7 @@ Public Class frmHaupt
 
 
                     Dim StrVersion As String
-                    Dim StrDate As Date
+                    Dim FileDate As Date
                     Dim BoolRet As Boolean
 
                     'Test ob Pfade für Sucherung existieren
@@ -110,28 +110,28 @@ Public Class frmHaupt
                     ' Reset before the three version reads; a Date set to Nothing holds
                     ' Date.MinValue.
                     StrVersion = String.Empty
-                    StrDate = Nothing
+                    FileDate = Nothing
 
                     If File.Exists(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.PresetAndMeasure) & "PCDMIS_Preset & Measure.exe") = True Then
                         StrVersion = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.PresetAndMeasure) & "PCDMIS_Preset & Measure.exe", "Version").ToString
-                        ' StrDate is a Date, so the string from ToString is converted with the
+                        ' FileDate is a Date, so the string from ToString is converted with the
                         ' current culture. A value that cannot be read as a date throws into the
                         ' Catch below, and the rest of the form setup is then skipped.
-                        StrDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.PresetAndMeasure) & "PCDMIS_Preset & Measure.exe", "Date").ToString
+                        FileDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.PresetAndMeasure) & "PCDMIS_Preset & Measure.exe", "Date").ToString
                         ' The checkboxes use the monospaced Courier New font from the designer, so
                         ' the padding spaces line up the version text. Each caption plus its
                         ' padding comes to 38 characters: 18 + 20, 29 + 9 and 37 + 1.
-                        chkPresetAndMeasureData.Text &= "                    Version: " & StrVersion & " (" & Format(StrDate, "dd.MM.yyyy") & ") data"
+                        chkPresetAndMeasureData.Text &= "                    Version: " & StrVersion & " (" & Format(FileDate, "dd.MM.yyyy") & ") data"
                     End If
                     If File.Exists(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.Supervisor) & "Hexmet_CMM_Supervisor.exe") = True Then
                         StrVersion = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.Supervisor) & "Hexmet_CMM_Supervisor.exe", "Version").ToString
-                        StrDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.Supervisor) & "Hexmet_CMM_Supervisor.exe", "Date").ToString
-                        chkPresetAndMeasureSupervisorData.Text &= "         Version: " & StrVersion & " (" & Format(StrDate, "dd.MM.yyyy") & ") data"
+                        FileDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.Supervisor) & "Hexmet_CMM_Supervisor.exe", "Date").ToString
+                        chkPresetAndMeasureSupervisorData.Text &= "         Version: " & StrVersion & " (" & Format(FileDate, "dd.MM.yyyy") & ") data"
                     End If
                     If File.Exists(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.InspectionPlaner) & "PCDMIS_Preset & Measure-Inspection Planer.exe") = True Then
                         StrVersion = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.InspectionPlaner) & "PCDMIS_Preset & Measure-Inspection Planer.exe", "Version").ToString
-                        StrDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.InspectionPlaner) & "PCDMIS_Preset & Measure-Inspection Planer.exe", "Date").ToString
-                        chkPresetAndMeasureInspectionPlannerData.Text &= " Version: " & StrVersion & " (" & Format(StrDate, "dd.MM.yyyy") & ") data"
+                        FileDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.InspectionPlaner) & "PCDMIS_Preset & Measure-Inspection Planer.exe", "Date").ToString
+                        chkPresetAndMeasureInspectionPlannerData.Text &= " Version: " & StrVersion & " (" & Format(FileDate, "dd.MM.yyyy") & ") data"
                     End If
 
                     ' Only Preset And Measure or Supervisor enable the copy button. A machine with
@@ -167,7 +167,7 @@ Public Class frmHaupt
             FoldersWithDataForZIPFile = New List(Of String)
 
             Dim StrVersion As String = String.Empty
-            Dim StrDate As Date = Nothing
+            Dim FileDate As Date = Nothing
             Dim BoolRet As Boolean = False
             Dim CanCopy As Boolean = False
             Dim BoolSucces As Boolean = False
@@ -197,9 +197,9 @@ Public Class frmHaupt
 
                         ' yyyyMMdd_HHmmss gives a 15-character stamp that sorts by time. The same
                         ' stamp names the staging folder and the archive.
-                        Dim Sync As String = DateTime.Now.ToString("yyyyMMdd_HHmmss")
+                        Dim TimeStamp As String = DateTime.Now.ToString("yyyyMMdd_HHmmss")
 
-                        Dim NewFolder As String = SetBackSlashOnEndOfPath(My.Settings.LastSelectedFolder) & "Archiv_" & Sync
+                        Dim NewFolder As String = SetBackSlashOnEndOfPath(My.Settings.LastSelectedFolder) & "Archiv_" & TimeStamp
 
                         ' Two runs within the same second produce the same name; this check lets
                         ' the second run reuse the folder instead of failing.
@@ -232,35 +232,34 @@ Public Class frmHaupt
                         CanCopy = dtaPaths.WritePermissionsForRegistryExist(NewFolder, "HKEY_CURRENT_CONFIG\Software\PC-DMIS 50 Converter\")
                         FileForPostprocessindData.WriteLine("RegWrite" & "  " & vbTab & "PCDMIS reg key PC-DMIS 50 Converter" & vbTab & "HKEY_CURRENT_CONFIG\Software\PC-DMIS 50 Converter = " & CanCopy.ToString.ToUpper)
 
-                        ' The String is initialised from the number 0, which gives "0". It is
-                        ' reset to "0" before each read, so every logged value starts from the
-                        ' same text.
-                        Dim BoolCanCopyTool As String = 0
+                        ' The value is reset to "0" before each read, so every logged value
+                        ' starts from the same text.
+                        Dim SettingValue As String = "0"
 
-                        BoolRet = MyPCDMIS.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointX", BoolCanCopyTool)
-                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointX Exists" & vbTab & "= " & BoolCanCopyTool.ToUpper)
+                        BoolRet = MyPCDMISSettings.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointX", SettingValue)
+                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointX Exists" & vbTab & "= " & SettingValue.ToUpper)
 
-                        BoolCanCopyTool = "0"
+                        SettingValue = "0"
 
-                        BoolRet = MyPCDMIS.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointY", BoolCanCopyTool)
-                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointY Exists" & vbTab & "= " & BoolCanCopyTool.ToUpper)
+                        BoolRet = MyPCDMISSettings.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointY", SettingValue)
+                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointY Exists" & vbTab & "= " & SettingValue.ToUpper)
 
-                        BoolCanCopyTool = "0"
+                        SettingValue = "0"
 
-                        BoolRet = MyPCDMIS.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointZ", BoolCanCopyTool)
-                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointZ Exists" & vbTab & "= " & BoolCanCopyTool.ToUpper)
+                        BoolRet = MyPCDMISSettings.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointZ", SettingValue)
+                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointZ Exists" & vbTab & "= " & SettingValue.ToUpper)
 
-                        BoolCanCopyTool = "0"
+                        SettingValue = "0"
 
-                        BoolRet = MyPCDMIS.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointMoveSequence", BoolCanCopyTool)
-                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointMoveSequence Exists" & vbTab & "= " & vbTab & BoolCanCopyTool.ToUpper)
+                        BoolRet = MyPCDMISSettings.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Parameters", "ClearPointMoveSequence", SettingValue)
+                        FileForPostprocessindData.WriteLine("Setting" & vbTab & vbTab & "PCDMIS key ClearPointMoveSequence Exists" & vbTab & "= " & vbTab & SettingValue.ToUpper)
 
                         'Ordner mit den Ausrichtungsfiles laden
                         APPSettings.FolderWKSExternSetting = String.Empty
 
                         ' The setting is cleared first, so a read that does not fill it leaves an
                         ' empty string and skips the copy below.
-                        BoolRet = MyPCDMIS.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Option", "RecallAlignUserSearchDirectory", APPSettings.FolderWKSExternSetting)
+                        BoolRet = MyPCDMISSettings.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Option", "RecallAlignUserSearchDirectory", APPSettings.FolderWKSExternSetting)
                         ' On a failed read the line looks like "The folder could not be determined
                         ' <CURRENT_USER\Option\RecallAlignUserSearchDirectory>". Placeholder {4}
                         ' is the three spaces, {5} the backslash, and {6}/{7} the angle brackets.
@@ -286,7 +285,7 @@ Public Class frmHaupt
 
                         APPSettings.FolderProbesSetting = String.Empty
 
-                        BoolRet = MyPCDMIS.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Option", "LoadProbeUserSearchDirectory", APPSettings.FolderProbesSetting)
+                        BoolRet = MyPCDMISSettings.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Option", "LoadProbeUserSearchDirectory", APPSettings.FolderProbesSetting)
 
                         If BoolRet = False Then
                             'Fehler --> Ordner konnte nicht ermittelt werden
@@ -310,7 +309,7 @@ Public Class frmHaupt
 
                         APPSettings.SearchOrder = String.Empty
 
-                        BoolRet = MyPCDMIS.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Option", "SearchOrder", APPSettings.SearchOrder)
+                        BoolRet = MyPCDMISSettings.GetPcdmisSetting(NewFolder, "CURRENT_USER", "Option", "SearchOrder", APPSettings.SearchOrder)
 
                         FileForPostprocessindData.WriteLine("Setting" & "   " & vbTab & "PCDMIS key SearchOrder" & vbTab & " = " & APPSettings.SearchOrder.ToString)
 
@@ -354,8 +353,8 @@ Public Class frmHaupt
                             ProgressBarStatus.Visible = True
 
                             StrVersion = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.PresetAndMeasure) & "PCDMIS_Preset & Measure.exe", "Version").ToString
-                            StrDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.PresetAndMeasure) & "PCDMIS_Preset & Measure.exe", "Date").ToString
-                            FileForPostprocessindData.WriteLine("Version" & "   " & vbTab & "PAM version string" & vbTab & " = " & StrVersion & "   " & Format(StrDate, "dd.MM.yyyy"))
+                            FileDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.PresetAndMeasure) & "PCDMIS_Preset & Measure.exe", "Date").ToString
+                            FileForPostprocessindData.WriteLine("Version" & "   " & vbTab & "PAM version string" & vbTab & " = " & StrVersion & "   " & Format(FileDate, "dd.MM.yyyy"))
 
                             If IO.Directory.Exists(SetBackSlashOnEndOfPath(APPSettings.OldFolderAlleUserEinstellungen) & "PCDMIS_Preset & Measure") Then
                                 CanCopy = dtaPaths.DirectoryPermissionsExist(NewFolder, SetBackSlashOnEndOfPath(APPSettings.OldFolderAlleUserEinstellungen) & "PCDMIS_Preset & Measure", "FileWrite")
@@ -392,8 +391,8 @@ Public Class frmHaupt
                             ProgressBarStatus.Visible = True
 
                             StrVersion = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.Supervisor) & "Hexmet_CMM_Supervisor.exe", "Version").ToString
-                            StrDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.Supervisor) & "Hexmet_CMM_Supervisor.exe", "Date").ToString
-                            FileForPostprocessindData.WriteLine("Version" & "   " & vbTab & "PAMSV version string" & vbTab & " = " & StrVersion & "   " & Format(StrDate, "dd.MM.yyyy"))
+                            FileDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.Supervisor) & "Hexmet_CMM_Supervisor.exe", "Date").ToString
+                            FileForPostprocessindData.WriteLine("Version" & "   " & vbTab & "PAMSV version string" & vbTab & " = " & StrVersion & "   " & Format(FileDate, "dd.MM.yyyy"))
 
                             If IO.Directory.Exists(SetBackSlashOnEndOfPath(APPSettings.OldFolderAlleUserEinstellungen) & "Hexmet_CMM_Supervisor") Then
                                 CanCopy = dtaPaths.DirectoryPermissionsExist(NewFolder, SetBackSlashOnEndOfPath(APPSettings.OldFolderAlleUserEinstellungen) & "Hexmet_CMM_Supervisor", "FileWrite")
@@ -421,8 +420,8 @@ Public Class frmHaupt
                             ProgressBarStatus.Visible = True
 
                             StrVersion = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.InspectionPlaner) & "PCDMIS_Preset & Measure-Inspection Planer.exe", "Version").ToString
-                            StrDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.InspectionPlaner) & "PCDMIS_Preset & Measure-Inspection Planer.exe", "Date").ToString
-                            FileForPostprocessindData.WriteLine("Version" & "   " & vbTab & "PAMIP version string" & vbTab & " = " & StrVersion & "   " & Format(StrDate, "dd.MM.yyyy"))
+                            FileDate = ApplicationData(SetBackSlashOnEndOfPath(APPSettings.InstallationFolder.InspectionPlaner) & "PCDMIS_Preset & Measure-Inspection Planer.exe", "Date").ToString
+                            FileForPostprocessindData.WriteLine("Version" & "   " & vbTab & "PAMIP version string" & vbTab & " = " & StrVersion & "   " & Format(FileDate, "dd.MM.yyyy"))
 
                             If IO.Directory.Exists(SetBackSlashOnEndOfPath(APPSettings.OldFolderAlleUserEinstellungen) & "PCDMIS_Preset & Measure-Inspection Planer") Then
                                 CanCopy = dtaPaths.DirectoryPermissionsExist(NewFolder, SetBackSlashOnEndOfPath(APPSettings.OldFolderAlleUserEinstellungen) & "PCDMIS_Preset & Measure-Inspection Planer", "FileWrite")
@@ -469,9 +468,9 @@ Public Class frmHaupt
 
                         ' 7za.exe is expected beside this executable. The archive is written to
                         ' the chosen folder, outside NewFolder, so 7-Zip never packs its own
-                        ' output. It is named "<ProductName>_Data_<Sync>.7z", which pairs it with
-                        ' the Archiv_<Sync> staging folder.
-                        Dim BoolSaved As Boolean = Create7zDataFile(SetBackSlashOnEndOfPath(My.Application.Info.DirectoryPath) & "7za.exe", SetBackSlashOnEndOfPath(NewFolder), SetBackSlashOnEndOfPath(My.Settings.LastSelectedFolder) & My.Application.Info.ProductName & "_Data_" & Sync & ".7z")
+                        ' output. It is named "<ProductName>_Data_<TimeStamp>.7z", which pairs it
+                        ' with the Archiv_<TimeStamp> staging folder.
+                        Dim BoolSaved As Boolean = Create7zDataFile(SetBackSlashOnEndOfPath(My.Application.Info.DirectoryPath) & "7za.exe", SetBackSlashOnEndOfPath(NewFolder), SetBackSlashOnEndOfPath(My.Settings.LastSelectedFolder) & My.Application.Info.ProductName & "_Data_" & TimeStamp & ".7z")
 
                         ' The staging folder is removed only when the archive was made and the
                         ' delete right check passes; otherwise it stays in the chosen folder.

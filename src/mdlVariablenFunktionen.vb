@@ -7,13 +7,13 @@ Module mdlVariablenFunktionen
     Public FileForPostprocessindData As StreamWriter
     Public FoldersWithDataForZIPFile As List(Of String)
     Public APPSettings As SettingsPaths_
-    Public MyPCDMIS As New PCDSettings
-    Public MyPCDMISSettings As New PCDMIS
-    Public PCDMISLastUsedVersionString As String = MyPCDMISSettings.GetLastUsedPCDMISVersion(My.Settings.LastSelectedFolder, True)
-    Public PCDMISLastUsedVersion As String = MyPCDMISSettings.GetLastUsedPCDMISVersion(My.Settings.LastSelectedFolder, False)
+    Public MyPCDMISSettings As New PCDSettings
+    Public MyPCDMIS As New PCDMIS
+    Public PCDMISLastUsedVersionString As String = MyPCDMIS.GetLastUsedPCDMISVersion(My.Settings.LastSelectedFolder, True)
+    Public PCDMISLastUsedVersion As String = MyPCDMIS.GetLastUsedPCDMISVersion(My.Settings.LastSelectedFolder, False)
     ''' <summary>
     ''' Module fields are initialised in text order, so this line must stay below the one that sets
-    ''' PCDMISLastUsedVersionString, and that one below MyPCDMISSettings.
+    ''' PCDMISLastUsedVersionString, and that one below MyPCDMIS.
     ''' </summary>
     Public SettingsHandler As New PcdmisSettings.SettingsHandler(PCDMISLastUsedVersionString)
 
